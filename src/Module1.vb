@@ -275,9 +275,10 @@ Module Module1
         Dim filecontent As String = ""
         Dim i As Integer = 0
         Dim k As Integer = 0
-        ' AllArgs always has at least one slot. n starts at -1 so the first argument lands in
-        ' index 0.
+        ' AllArgs always has at least one slot, empty when there are no arguments. n starts at -1
+        ' so the first argument lands in index 0.
         ReDim AllArgs(0)
+        AllArgs(0) = ""
         Dim n As Integer = -1
         With My.Application.CommandLineArgs
             For i = 0 To .Count - 1
