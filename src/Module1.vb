@@ -112,7 +112,7 @@ Module Module1
 
         ' opens this client's ini file for easy editing
         If ArgExists("-config") Then
-            Call Process.Start("notepad.exe", LocalINI)
+            Call Process.Start("notepad.exe", Quote & LocalINI & Quote)
             Return
         End If
 
@@ -177,8 +177,9 @@ Module Module1
         pInfo.RedirectStandardOutput = True
         Dim args As String = ""
 
-        ' this line gets executed only if the perl 'perl client' is used for this job
-        If PerlClient > "" And PerlEXE > "" Then args += (IIf(PerlClient.Contains(" "), Quote, "") + PerlClient + IIf(PerlClient.Contains(" "), Quote, "") + " ")
+        ' this line gets executed only if the perl 'perl client' is used for this job; perl opens the script
+        ' itself, so its path is always quoted and given with forward slashes, which perl reads on every system
+        If PerlClient > "" And PerlEXE > "" Then args += (Quote + PerlClient.Replace("\", "/") + Quote + " ")
         args += "-wcl"
 
         Dim arg As String = ""
@@ -285,6 +286,7 @@ Module Module1
                 If i < .Count - 1 AndAlso
                     (.Item(i).ToLower = "-z" Or .Item(i).ToLower = "-zx") Then
                     filecontent = GetFile(.Item(i + 1))
+                    If .Item(i).ToLower = "-zx" AndAlso File.Exists(.Item(i + 1)) Then File.Delete(.Item(i + 1))
                     ' File content is flattened: line breaks and tabs become spaces and runs of
                     ' spaces collapse to one, so the split below only sees single separators.
                     filecontent = filecontent.Replace(vbCrLf, Chr(10))
