@@ -15,11 +15,9 @@ Public Class JobTests
     End Sub
 
     ' Starts uf90c.exe with its local INI, user folder and temporary files in this test's folder,
-    ' the stand-in Notepad on PATH and an editor that notes the file it is asked to open.
+    ' the stand-in Notepad on PATH and this folder's editor as the one it opens files with.
     Private Sub Run(ini As String, ParamArray args() As String)
         File.WriteAllText(Dir & "/TORNERIO/uf90c.ini", ini.Replace(vbLf, vbCrLf))
-        File.WriteAllText(Dir & "/editor", "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Dir & "/opened""" & vbLf)
-        Process.Start("chmod", "+x " & Dir & "/editor").WaitForExit()
         Dim info As New ProcessStartInfo(Bin & "/uf90c.exe", String.Join(" ", args.Select(Function(a) """" & a & """")))
         info.UseShellExecute = False
         info.EnvironmentVariables("ProgramData") = Dir
@@ -89,6 +87,9 @@ Public Class JobTests
 
     <Fact>
     Public Sub ConfigOpensTheLocalIniInNotepad()
+        ' an editor that notes the file it is asked to open
+        File.WriteAllText(Dir & "/editor", "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Dir & "/opened""" & vbLf)
+        Process.Start("chmod", "+x " & Dir & "/editor").WaitForExit()
         Run("[defaults]" & vbLf, "-config")
         For i As Integer = 1 To 50
             If File.Exists(Dir & "/opened") Then Exit For
