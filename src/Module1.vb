@@ -75,7 +75,7 @@ Module Module1
         ' if running from the Visual Studio debug area
         If InStr(HomeFolder, "Visual Studio 2010") > 0 Then ConsoleClient = "m:\u0\unform90\client\uf90cc\uf90cc.exe"
         If InStr(HomeFolder, "Visual Studio 2010") > 0 Then PerlClient = "m:\u0\unform90\client\uf90c.pl"
-        If InStr(HomeFolder, "Visual Studio 2010") > 0 Then EngMsgsFile = "m:u0\unform90\client\uf90cmsg.eng"
+        If InStr(HomeFolder, "Visual Studio 2010") > 0 Then EngMsgsFile = "m:\u0\unform90\client\uf90cmsg.eng"
 
         ' set default messages for titles used in message boxes
         MessageTitle = GetMsg("Main", "MessageTitle")
@@ -210,6 +210,8 @@ Module Module1
         ' initialize the process using ProcessStartInfo
         Dim cmd As Process = New Process()
         cmd = Process.Start(pInfo)
+        ' standard output is not shown; it is read and dropped so that a full pipe never stops the client
+        cmd.BeginOutputReadLine()
         Dim temp As IO.StreamReader = cmd.StandardError
         Dim str As String = ""
 
@@ -225,10 +227,14 @@ Module Module1
                 If Not str = Nothing Then
                     frmStatus.txtStatus.Text += (str & vbCrLf)
                 End If
+            Else
+                temp.ReadLine() ' without the status window standard error is read and dropped, for the same reason
             End If
             If CancelJob Then
                 cmd.Kill() ' CancelJob set to true by user when the cancel button is clicked on the status form
                 ' Returning here skips the final read and the closing delay.
+                temp.Close()
+                cmd.Close()
                 Return
             End If
             Application.DoEvents()
@@ -242,6 +248,8 @@ Module Module1
             ' delay just a little longer so the user has a chance to see trailing information in the status window
             Threading.Thread.Sleep(2000)
         End If
+        temp.Close()
+        cmd.Close()
 
     End Sub
 
@@ -298,6 +306,7 @@ Module Module1
                     Loop
                     n += 1
                     ReDim Preserve AllArgs(n)
+                    AllArgs(n) = "" ' an empty file leaves this slot empty, not unset
                     Dim whitespace As Boolean = False
                     For k = 1 To Len(filecontent)
                         ' A double quote toggles quoted mode. Spaces inside quotes stay in the
@@ -446,11 +455,12 @@ Module Module1
                 For i As Integer = 1 To ary.Length - 1
                     If InStr(LCase(ary(i)), LCase(name) & "=") = 1 Then
                         ' The value is everything after the first "=", with \n, \r and \\ turned
-                        ' back into LF, CR and a single backslash.
+                        ' back into LF, CR and a single backslash; \\ is set aside first, so that
+                        ' c:\\new stays c:\new.
                         ReadINI = Replace _
                                     (Replace _
                                         (Replace( _
-                                            Mid(ary(i), InStr(ary(i), "=") + 1), "\n", vbLf), "\r", vbCr), "\\", "\")
+                                            Replace(Mid(ary(i), InStr(ary(i), "=") + 1), "\\", Chr(0)), "\n", vbLf), "\r", vbCr), Chr(0), "\")
                         Exit Function
                     End If
                 Next
@@ -529,6 +539,7 @@ Module Module1
         ' CRLF.
         fn = TrimCRLF(TrimCRLF(pre, 3) & vbCrLf & TrimCRLF(sec, 3) & vbCrLf & TrimCRLF(post, 3), 3) & vbCrLf
         PutFile(filename, fn)
+        MsgsFilename = "" ' the next ReadINI reads the file again, not the cached text
 
     End Sub
 

@@ -16,7 +16,8 @@ Public Class JobTests
 
     ' Starts uf90c.exe with its local INI, user folder and temporary files in this test's folder,
     ' the stand-in Notepad on PATH and this folder's editor as the one it opens files with.
-    Private Sub Run(ini As String, ParamArray args() As String)
+    ' False when it has not ended within a minute.
+    Private Function Run(ini As String, ParamArray args() As String) As Boolean
         File.WriteAllText(Dir & "/TORNERIO/uf90c.ini", ini.Replace(vbLf, vbCrLf))
         Dim info As New ProcessStartInfo(Bin & "/uf90c.exe", String.Join(" ", args.Select(Function(a) """" & a & """")))
         info.UseShellExecute = False
@@ -24,8 +25,11 @@ Public Class JobTests
         info.EnvironmentVariables("appdata") = Dir
         info.EnvironmentVariables("VISUAL") = Dir & "/editor"
         info.EnvironmentVariables("PATH") = Path.GetFullPath(Bin & "/../../../../../stubs") & ":" & Environment.GetEnvironmentVariable("PATH")
-        Process.Start(info).WaitForExit()
-    End Sub
+        Dim p As Process = Process.Start(info)
+        If p.WaitForExit(60000) Then Return True
+        p.Kill()
+        Return False
+    End Function
 
     ' Sets the globals as Main does before it calls RunCC, with the status window on.
     Private Sub Prepare(ParamArray args() As String)
@@ -67,7 +71,8 @@ Public Class JobTests
         File.WriteAllLines(Dir & "/in put.txt", {"one"})
         File.WriteAllText(Dir & "/args.z", "-i """ & Dir & "/in put.txt""")
         File.WriteAllText(Dir & "/args.zx", "-o" & vbCrLf & vbTab & Dir & "/out.txt" & vbCrLf)
-        Run("", "-z", Dir & "/args.z", "-zx", Dir & "/args.zx")
+        File.WriteAllText(Dir & "/empty.z", "")
+        Run("", "-z", Dir & "/args.z", "-zx", Dir & "/args.zx", "-z", Dir & "/empty.z")
         Assert.Equal({"one"}, File.ReadAllLines(Dir & "/out.txt"))
         Assert.True(File.Exists(Dir & "/args.z"))
         Assert.False(File.Exists(Dir & "/args.zx"))
@@ -83,6 +88,11 @@ Public Class JobTests
         File.WriteAllLines(Dir & "/in.txt", {"one", "two"})
         Run("[defaults]" & vbLf & "home=" & home & vbLf & "perl=/usr/bin/perl" & vbLf, "-i", Dir & "/in.txt", "-o", Dir & "/out.txt")
         Assert.Equal({"one", "two"}, File.ReadAllLines(Dir & "/out.txt"))
+
+        ' a client that writes more than a pipe holds to standard output and standard error
+        File.WriteAllText(home & "/uf90c.pl", "print 'x' x 200000; print STDERR 'y' x 200000; open my $o, '>', $ARGV[-1]; print $o ""done\n"";")
+        Assert.True(Run("[defaults]" & vbLf & "home=" & home & vbLf & "perl=/usr/bin/perl" & vbLf, "-i", Dir & "/in.txt", "-o", Dir & "/big.txt"))
+        Assert.Equal({"done"}, File.ReadAllLines(Dir & "/big.txt"))
     End Sub
 
     <Fact>

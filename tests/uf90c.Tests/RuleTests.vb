@@ -22,9 +22,10 @@ Public Class RuleTests
     <Fact>
     Public Sub IniValuesAreReadFromTheirOwnSection()
         Dim fn As String = Path.GetTempFileName()
-        File.WriteAllText(fn, "[defaults]" & vbCrLf & "Home=/a" & vbCrLf & "perl=c:\\perl\nx" & vbCrLf & "[other]" & vbCrLf & "home=/b" & vbCrLf)
+        File.WriteAllText(fn, "[defaults]" & vbCrLf & "Home=/a" & vbCrLf & "perl=c:\\perl\nx" & vbCrLf & "new=c:\\new" & vbCrLf & "[other]" & vbCrLf & "home=/b" & vbCrLf)
         Assert.Equal("/a", ReadINI(fn, "defaults", "home"))
         Assert.Equal("c:\perl" & vbLf & "x", ReadINI(fn, "defaults", "perl"))
+        Assert.Equal("c:\new", ReadINI(fn, "defaults", "new"))
         Assert.Equal("/b", ReadINI(fn, "other", "home"))
         Assert.Equal("none", ReadINI(fn, "other", "perl", "none"))
         Assert.Equal("none", ReadINI(fn, "missing", "home", "none"))
