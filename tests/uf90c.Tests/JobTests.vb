@@ -86,12 +86,13 @@ Public Class JobTests
         File.Copy(Bin & "/uf90cmsg.eng", home & "/uf90cmsg.eng")
         File.Copy(Bin & "/uf90c.pl", home & "/uf90c.pl")
         File.WriteAllLines(Dir & "/in.txt", {"one", "two"})
-        Run("[defaults]" & vbLf & "home=" & home & vbLf & "perl=/usr/bin/perl" & vbLf, "-i", Dir & "/in.txt", "-o", Dir & "/out.txt")
+        Dim ini As String = "[defaults]" & vbLf & "home=" & home & vbLf & "perl=/usr/bin/perl" & vbLf
+        Run(ini, "-i", Dir & "/in.txt", "-o", Dir & "/out.txt")
         Assert.Equal({"one", "two"}, File.ReadAllLines(Dir & "/out.txt"))
 
         ' a client that writes more than a pipe holds to standard output and standard error
         File.WriteAllText(home & "/uf90c.pl", "print 'x' x 200000; print STDERR 'y' x 200000; open my $o, '>', $ARGV[-1]; print $o ""done\n"";")
-        Assert.True(Run("[defaults]" & vbLf & "home=" & home & vbLf & "perl=/usr/bin/perl" & vbLf, "-i", Dir & "/in.txt", "-o", Dir & "/big.txt"))
+        Assert.True(Run(ini, "-i", Dir & "/in.txt", "-o", Dir & "/big.txt"))
         Assert.Equal({"done"}, File.ReadAllLines(Dir & "/big.txt"))
     End Sub
 
