@@ -183,7 +183,7 @@ Module Module1
         args += "-wcl"
 
         Dim arg As String = ""
-        Dim whitespace() As Char = {Chr(32), Chr(59), Chr(62), Chr(60), Chr(124)}
+        Dim needsQuotes() As Char = {" "c, ";"c, ">"c, "<"c, "|"c}
         ' build the argument string and quote items if needed
         For i As Integer = 0 To AllArgs.Length - 1
             args += " "
@@ -191,7 +191,7 @@ Module Module1
             ' Arguments holding a space, ;, >, < or | are quoted for the command line. Those
             ' already starting with a quote, such as quoted items read from -z files, are passed
             ' as they are.
-            If arg.IndexOfAny(whitespace) >= 0 AndAlso Not arg.StartsWith(Quote) Then arg = Quote & arg & Quote
+            If arg.IndexOfAny(needsQuotes) >= 0 AndAlso Not arg.StartsWith(Quote) Then arg = Quote & arg & Quote
             args += arg
         Next
 
@@ -208,12 +208,11 @@ Module Module1
         pInfo.Arguments = args
 
         ' initialize the process using ProcessStartInfo
-        Dim cmd As Process = New Process()
-        cmd = Process.Start(pInfo)
+        Dim cmd As Process = Process.Start(pInfo)
         ' standard output is not shown; it is read and dropped so that a full pipe never stops the client
         cmd.BeginOutputReadLine()
-        Dim temp As IO.StreamReader = cmd.StandardError
-        Dim str As String = ""
+        Dim stderr As IO.StreamReader = cmd.StandardError
+        Dim line As String = ""
 
         ' Polls every 100 ms and calls DoEvents so the status window and its cancel button keep
         ' responding.
@@ -221,19 +220,19 @@ Module Module1
             If ShowStatus Then
                 ' ReadLine waits for a whole line, so cancel and window events are only handled
                 ' between lines of output.
-                str = temp.ReadLine()
+                line = stderr.ReadLine()
                 ' In Visual Basic an empty string compares equal to Nothing, so blank lines and
                 ' end of stream are both skipped.
-                If Not str = Nothing Then
-                    frmStatus.txtStatus.Text += (str & vbCrLf)
+                If Not line = Nothing Then
+                    frmStatus.txtStatus.Text += (line & vbCrLf)
                 End If
             Else
-                temp.ReadLine() ' without the status window standard error is read and dropped, for the same reason
+                stderr.ReadLine() ' without the status window standard error is read and dropped, for the same reason
             End If
             If CancelJob Then
                 cmd.Kill() ' CancelJob set to true by user when the cancel button is clicked on the status form
                 ' Returning here skips the final read and the closing delay.
-                temp.Close()
+                stderr.Close()
                 cmd.Close()
                 Return
             End If
@@ -244,11 +243,11 @@ Module Module1
         If ShowStatus Then
             ' Pick up whatever was written to standard error after the last line read before the
             ' process exited.
-            frmStatus.txtStatus.Text += (temp.ReadToEnd())
+            frmStatus.txtStatus.Text += (stderr.ReadToEnd())
             ' delay just a little longer so the user has a chance to see trailing information in the status window
             Threading.Thread.Sleep(2000)
         End If
-        temp.Close()
+        stderr.Close()
         cmd.Close()
 
     End Sub
