@@ -296,9 +296,9 @@ Module Module1
                     If .Item(i).ToLower = "-zx" AndAlso File.Exists(.Item(i + 1)) Then File.Delete(.Item(i + 1))
                     ' File content is flattened: line breaks and tabs become spaces and runs of
                     ' spaces collapse to one, so the split below only sees single separators.
-                    filecontent = filecontent.Replace(vbCrLf, Chr(10))
-                    filecontent = filecontent.Replace(Chr(10), " ")
-                    filecontent = filecontent.Replace(Chr(9), " ")
+                    filecontent = filecontent.Replace(vbCrLf, vbLf)
+                    filecontent = filecontent.Replace(vbLf, " ")
+                    filecontent = filecontent.Replace(vbTab, " ")
                     filecontent = Trim(filecontent)
                     Do Until InStr(filecontent, "  ") = 0
                         filecontent = filecontent.Replace("  ", " ")
@@ -306,14 +306,14 @@ Module Module1
                     n += 1
                     ReDim Preserve AllArgs(n)
                     AllArgs(n) = "" ' an empty file leaves this slot empty, not unset
-                    Dim whitespace As Boolean = False
+                    Dim inQuotes As Boolean = False
                     For k = 1 To Len(filecontent)
                         ' A double quote toggles quoted mode. Spaces inside quotes stay in the
                         ' argument, and the quote characters themselves are kept. For a file
                         ' holding -o "c:\my out.pdf", the result is -o and "c:\my out.pdf" with
                         ' its quotes.
-                        If Mid(filecontent, k, 1) = Quote Then whitespace = Not whitespace
-                        If Mid(filecontent, k, 1) <> " " Or whitespace Then
+                        If Mid(filecontent, k, 1) = Quote Then inQuotes = Not inQuotes
+                        If Mid(filecontent, k, 1) <> " " Or inQuotes Then
                             AllArgs(n) += Mid(filecontent, k, 1)
                         Else
                             n += 1
