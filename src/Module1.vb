@@ -414,31 +414,31 @@ Module Module1
         ' the associated name-value line is limited to just the name at which point the value after the equal sign is
         ' converted to a vb.net string.
         Dim txt As String
-        Dim fn As String
+        Dim content As String
         If File.Exists(filename) Then
             ' Only the most recently read file is cached, so alternating between two files rereads
             ' each one every time. The leading CRLF lets a header on the very first line match the
             ' vbCrLf & "[" search.
             If MsgsFilename <> filename Then
-                fn = vbCrLf & GetFile(filename)
+                content = vbCrLf & GetFile(filename)
             Else
-                fn = MsgsText
+                content = MsgsText
             End If
             MsgsFilename = filename
-            MsgsText = fn
+            MsgsText = content
         Else
             ' When the file does not exist, the name itself is searched as ini text. A missing
             ' file therefore yields defval rather than an error, and the one-file cache is
             ' cleared.
-            fn = vbCrLf & filename ' when the file does not exist assume that 'filename' is the text contents instead
+            content = vbCrLf & filename ' when the file does not exist assume that 'filename' is the text contents instead
             MsgsFilename = ""
             MsgsText = ""
         End If
         txt = ""
-        Dim k As Integer = InStr(fn, vbCrLf & "[" & section & "]")
+        Dim k As Integer = InStr(content, vbCrLf & "[" & section & "]")
         If k > 0 Then
             ' Skip the leading CRLF so txt begins at "[section]".
-            txt = Mid(fn, k + 2)
+            txt = Mid(content, k + 2)
             k = InStr(txt, vbCrLf & "[")
             ' Keep the section up to and including the CRLF before the next header. For "[a]" CRLF
             ' "x=1" CRLF "[b]", k is 9 and the first 10 characters are kept.
@@ -459,7 +459,7 @@ Module Module1
                         ReadINI = Replace _
                                     (Replace _
                                         (Replace( _
-                                            Replace(Mid(ary(i), InStr(ary(i), "=") + 1), "\\", Chr(0)), "\n", vbLf), "\r", vbCr), Chr(0), "\")
+                                            Replace(Mid(ary(i), InStr(ary(i), "=") + 1), "\\", vbNullChar), "\n", vbLf), "\r", vbCr), vbNullChar, "\")
                         Exit Function
                     End If
                 Next
@@ -486,24 +486,24 @@ Module Module1
         ' Note: in either case, if the section does not already exist then one is added to the end of file before
         ' writing the name-value line or more.
 
-        Dim fn As String = vbCrLf & GetFile(filename)
+        Dim content As String = vbCrLf & GetFile(filename)
         Dim pre As String = ""
         Dim sec As String = ""
         Dim post As String = ""
 
-        Dim k As Integer = InStr(fn, vbCrLf & "[" & section & "]")
+        Dim k As Integer = InStr(content, vbCrLf & "[" & section & "]")
         If k > 0 Then
             ' pre keeps everything before the header, including the CRLF ahead of it. post starts
             ' at the next header, so all other sections are written back untouched.
-            pre = Left(fn, k + 1)
-            sec = Mid(fn, k + 2)
+            pre = Left(content, k + 1)
+            sec = Mid(content, k + 2)
             k = InStr(sec, vbCrLf & "[")
             If k > 0 Then
                 post = Mid(sec, k + 2)
                 sec = Left(sec, k + 1)
             End If
         Else
-            pre = fn
+            pre = content
             sec = "[" & section & "]" & vbCrLf
         End If
         If name > "" Then
@@ -536,8 +536,8 @@ Module Module1
         ' Blank lines at each join are trimmed so repeated saves do not pile up empty lines. The
         ' vbCrLf added at the top is removed again here, and the file always ends with exactly one
         ' CRLF.
-        fn = TrimCRLF(TrimCRLF(pre, 3) & vbCrLf & TrimCRLF(sec, 3) & vbCrLf & TrimCRLF(post, 3), 3) & vbCrLf
-        PutFile(filename, fn)
+        content = TrimCRLF(TrimCRLF(pre, 3) & vbCrLf & TrimCRLF(sec, 3) & vbCrLf & TrimCRLF(post, 3), 3) & vbCrLf
+        PutFile(filename, content)
         MsgsFilename = "" ' the next ReadINI reads the file again, not the cached text
 
     End Sub
