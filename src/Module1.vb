@@ -547,10 +547,9 @@ Module Module1
         ' this code page is similar to ascii in that it uses one byte characters but it goes beyond the 8-bit limit of ascii to
         ' handle extended international characters.  UTF and Default page translations from bytes to string and back messed
         ' up characters for one and ignored characters for others depending on the direction of the conversion.
-        Dim en As Encoding = isoLatin1
         ' A missing file reads as an empty string.
         If IO.File.Exists(filename) Then
-            Return en.GetString(File.ReadAllBytes(filename))
+            Return isoLatin1.GetString(File.ReadAllBytes(filename))
         Else
             Return ""
         End If
@@ -562,8 +561,7 @@ Module Module1
         ' handle extended international characters.  UTF and Default page translations from bytes to string and back messed
         ' up characters for one and ignored characters for others depending on the direction of the conversion.
         ' Note: instead of WriteAllText it is necessary to use WriteAllBytes so that the encoding applied internally
-        Dim en As Encoding = isoLatin1
-        Call File.WriteAllBytes(filename, en.GetBytes(content))
+        Call File.WriteAllBytes(filename, isoLatin1.GetBytes(content))
     End Sub
 
     Function TrimCRLF(ByVal s As String, ByVal mode As Integer) As String
@@ -627,9 +625,8 @@ Module Module1
             f.Top = Val(ary(1))
             f.Width = Val(ary(2))
             f.Height = Val(ary(3))
-            ' State 1 is FormWindowState.Minimized, which is never saved, so in that case the
-            ' form's own state is kept.
-            If Val(ary(4)) <> 1 Then f.WindowState = CInt(Val(ary(4)))
+            ' A minimized state is never saved, so in that case the form's own state is kept.
+            If Val(ary(4)) <> FormWindowState.Minimized Then f.WindowState = CInt(Val(ary(4)))
             ' if the left application wwas minimized restore it to a normal state.
             If f.WindowState = FormWindowState.Minimized Then f.WindowState = FormWindowState.Normal
             ' keep info on screen
@@ -657,7 +654,6 @@ Module Module1
     Sub LoadCaptions(ByRef Container As System.Windows.Forms.Control, ByVal FormName As String)
         ' Loads partial form and menu captions and tips from the text imported with the master resource keys
 
-        Dim captionsFile As String = MsgsFile
         ' Top level call goes through the local controls.  To do this it calls itself, recursively, for each child control.
         Dim msgname As String = ""
         Dim msgvalue As String = ""
